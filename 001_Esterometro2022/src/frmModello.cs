@@ -1,7 +1,11 @@
 using System;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
+using System.Data;
+using System.Linq;
+using System.Text.RegularExpressions;
 using ADODB;
+using Janus.Windows.GridEX;
 
 namespace Esterometro2022
 {	
@@ -292,7 +296,7 @@ namespace Esterometro2022
                 Exception x = ex;
                 // Any failure while opening or reading the records ends the import here. Rows
                 // added before the failure stay in the grid.
-                basGestioneErrore.GestioneERRORE(0, x.Message, "ImportDaFatturazioneVendite");
+                basGestioneErrore.GestioneERRORE(0, x.Message, "ImportDaParcellazioneAcquisti");
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
         }
@@ -482,6 +486,88 @@ namespace Esterometro2022
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
             return rtn;
+        }
+
+        // Set by the sezionale lookups: the last one found is of electronic invoices.
+        public bool SezionaleFE;
+
+        private void cmdImportaAcquisti_Click(object sender, EventArgs e)
+        {
+            ImportDaParcellazioneAcquisti();
+        }
+
+        // Clears the document and the amount slots of basModulo before each imported record.
+        public void SvuotaDati()
+        {
+            basModulo.TipoDocumento = basModulo.Numero = basModulo.Rettifica_IdFile = "";
+            basModulo.IDTESTATA = basModulo.Rettifica_Posizione = 0;
+            basModulo.Data = basModulo.DataRegistrazione = default;
+            basModulo.ERRORI = false;
+            basModulo.CF_IdFiscaleIVA_IdPaese = basModulo.CF_IdFiscaleIVA_IdCodice = basModulo.CF_CodiceFiscale = basModulo.CF_Denominazione = basModulo.CF_Cognome = basModulo.CF_Nome = "";
+            basModulo.CF_Sede_Indirizzo = basModulo.CF_Sede_NumeroCivico = basModulo.CF_Sede_CAP = basModulo.CF_Sede_Comune = basModulo.CF_Sede_Provincia = basModulo.CF_Sede_Nazione = "";
+            basModulo.CF_StabileOrganizzazione_Indirizzo = basModulo.CF_StabileOrganizzazione_NumeroCivico = basModulo.CF_StabileOrganizzazione_CAP = "";
+            basModulo.CF_StabileOrganizzazione_Comune = basModulo.CF_StabileOrganizzazione_Provincia = basModulo.CF_StabileOrganizzazione_Nazione = "";
+            basModulo.CF_RappresentanteFiscale_IdPaese = basModulo.CF_RappresentanteFiscale_IdCodice = basModulo.CF_RappresentanteFiscale_Denominazione = "";
+            basModulo.CF_RappresentanteFiscale_Nome = basModulo.CF_RappresentanteFiscale_Cognome = "";
+            foreach (Array righi in new Array[] { basModulo.ImponibileImporto, basModulo.Imposta, basModulo.Aliquota, basModulo.Natura, basModulo.Detraibile, basModulo.Deducibile, basModulo.EsigibilitaIVA })
+                Array.Clear(righi, 0, righi.Length);
+        }
+
+        private DataTable Elenco(bool Acquisti)
+        {
+            return (DataTable)(Acquisti ? rptcListaAcquisti : rptcListaVendite).DataSource;
+        }
+
+        /// <summary>
+        /// The next free header id of the purchases (true) or sales list: one past the highest, 1 when empty.
+        /// </summary>
+        public int IDTESTATALibera(bool Acquisti)
+        {
+            object Massimo = Elenco(Acquisti).Compute("MAX(IDTESTATA)", "");
+            return Information.IsDBNull(Massimo) ? 1 : Conversions.ToInteger(Massimo) + 1;
+        }
+
+        /// <summary>
+        /// The Natura of a VAT code of the parcellazione database, or "" when it has none.
+        /// </summary>
+        public string CodiceIVAParcellazioneNatura(string CodiceIVA)
+        {
+            Command c = new Command { ActiveConnection = basModulo.BaseParcellazione, CommandText = "SELECT NATURA FROM CODICIIVA WHERE CODICE = ?" };
+            object Parametri = new object[] { CodiceIVA };
+            Recordset r = c.Execute(out _, ref Parametri);
+            string Natura = r.EOF || Information.IsDBNull(r.Fields["NATURA"].Value) ? "" : Conversions.ToString(r.Fields["NATURA"].Value);
+            r.Close();
+            return Natura;
+        }
+
+        /// <summary>
+        /// Adds the current document of basModulo as a row of the purchases (Acquisti) or sales list;
+        /// AccendiAnomalie then refreshes the error label. Every caller adds a new row, so Modifica and
+        /// Sostituisci are always false and are not read.
+        /// </summary>
+        public void AggiungiRiga(bool Modifica, bool Sostituisci, bool Acquisti, bool AccendiAnomalie)
+        {
+            Elenco(Acquisti).Rows.Add(basModulo.IDTESTATA, basModulo.TipoDocumento, basModulo.Numero, basModulo.Data, basModulo.DataRegistrazione,
+                basModulo.CF_Denominazione, basModulo.CF_IdFiscaleIVA_IdPaese, basModulo.ImponibileImporto.Sum(), basModulo.Imposta.Sum(), basModulo.ERRORI);
+            if (AccendiAnomalie)
+                AccendiLBLAnomalie();
+        }
+
+        public void AttivaFiltroVendite()
+        {
+            Filtra(rptcListaVendite, txtFiltroVendite.Text);
+        }
+
+        public void AttivaFiltroAcquisti()
+        {
+            Filtra(rptcListaAcquisti, txtFiltroAcquisti.Text);
+        }
+
+        // Shows only the rows whose counterparty name holds the text, in any case; no text shows all.
+        private static void Filtra(GridEX Lista, string Testo)
+        {
+            string Cerca = Regex.Replace(Testo, @"[\[\]*%]", "[$0]").Replace("'", "''");
+            ((DataTable)Lista.DataSource).DefaultView.RowFilter = Testo.Length == 0 ? "" : "DENOMINAZIONE LIKE '%" + Cerca + "%'";
         }
     }
 }
