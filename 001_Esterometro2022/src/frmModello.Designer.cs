@@ -93,6 +93,7 @@ namespace Esterometro2022
             tabVendite.Controls.Add(txtFiltroVendite);
             tabVendite.Controls.Add(rptcListaVendite);
             tabVendite.Name = "tabVendite";
+            tabVendite.Padding = new Padding(6, 34, 6, 6);
             tabVendite.Text = "Fatture emesse";
             // 
             // tabAcquisti
@@ -102,6 +103,7 @@ namespace Esterometro2022
             tabAcquisti.Controls.Add(cmdImportaAcquisti);
             tabAcquisti.Controls.Add(rptcListaAcquisti);
             tabAcquisti.Name = "tabAcquisti";
+            tabAcquisti.Padding = new Padding(6, 34, 6, 6);
             tabAcquisti.Text = "Fatture ricevute";
             // 
             // chkAttivaFiltroVendite, txtFiltroVendite, rptcListaVendite
@@ -112,10 +114,8 @@ namespace Esterometro2022
             txtFiltroVendite.Location = new Point(112, 6);
             txtFiltroVendite.Name = "txtFiltroVendite";
             txtFiltroVendite.Size = new Size(200, 20);
-            rptcListaVendite.Anchor = tabElenchi.Anchor;
-            rptcListaVendite.Location = new Point(6, 34);
+            rptcListaVendite.Dock = DockStyle.Fill;
             rptcListaVendite.Name = "rptcListaVendite";
-            rptcListaVendite.Size = new Size(776, 334);
             // 
             // chkAttivaFiltroAcquisti, txtFiltroAcquisti, cmdImportaAcquisti, rptcListaAcquisti
             // 
@@ -130,10 +130,8 @@ namespace Esterometro2022
             cmdImportaAcquisti.Size = new Size(180, 23);
             cmdImportaAcquisti.Text = "&Importa da parcellazione";
             cmdImportaAcquisti.VisualStyle = Janus.Windows.UI.VisualStyle.Office2007;
-            rptcListaAcquisti.Anchor = tabElenchi.Anchor;
-            rptcListaAcquisti.Location = new Point(6, 34);
+            rptcListaAcquisti.Dock = DockStyle.Fill;
             rptcListaAcquisti.Name = "rptcListaAcquisti";
-            rptcListaAcquisti.Size = new Size(776, 334);
             // 
             // stbModello
             // 

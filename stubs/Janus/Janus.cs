@@ -144,7 +144,6 @@ namespace Janus.Windows.GridEX
         {
             AllowUserToAddRows = false;
             ReadOnly = true;
-            AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill;
         }
 
         public FilterMode FilterMode { get; set; }
