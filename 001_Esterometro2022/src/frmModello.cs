@@ -14,6 +14,7 @@ namespace Esterometro2022
         private void ImportDaParcellazioneAcquisti()
         {
             bool Trovati = default;
+            Recordset r = new Recordset();
             try
             {
                 if (!basModulo.ApriDBParcellazione())
@@ -25,7 +26,6 @@ namespace Esterometro2022
                 string Sezionale;
                 // 2019 NUOVO PERIODO PER IMPORT FATTURE DA PARCELLAZIONE
                 string Where = "";
-                Recordset r = new Recordset();
                 bool Inserisci = true;
                 string Messaggio = "";
                 string DataQuery1 = "";
@@ -262,7 +262,8 @@ namespace Esterometro2022
                 }
 
                 // Closing the recordset here, before the log or the message box, releases the
-                // cursor whether or not anything was found.
+                // cursor whether or not anything was found; the count is kept for the progress bar.
+                int NumeroRecord = r.RecordCount;
                 r.Close();
                 r = null;
                 // The log opens only when at least one record passed the counterparty filter.
@@ -280,7 +281,7 @@ namespace Esterometro2022
                 {
                     stbModello.Panels["pgbTempo"].ProgressBarValue = stbModello.Panels["pgbTempo"].ProgressBarMaxValue;
                     stbModello.Panels["pgbTempo"].Visible = false;
-                    stbModello.Panels["pgbTempo"].ProgressBarMaxValue = r.RecordCount + 10;
+                    stbModello.Panels["pgbTempo"].ProgressBarMaxValue = NumeroRecord + 10;
                     stbModello.Panels["pgbTempo"].ProgressBarValue = 0;
                 }
                 catch (Exception ex)
@@ -295,7 +296,9 @@ namespace Esterometro2022
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
                 Exception x = ex;
                 // Any failure while opening or reading the records ends the import here. Rows
-                // added before the failure stay in the grid.
+                // added before the failure stay in the grid; a recordset still open is closed.
+                if (r != null && r.State == (int)ObjectStateEnum.adStateOpen)
+                    r.Close();
                 basGestioneErrore.GestioneERRORE(0, x.Message, "ImportDaParcellazioneAcquisti");
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }

@@ -9,6 +9,7 @@ namespace ADODB
 {
     public enum CursorTypeEnum { adOpenKeyset = 1 }
     public enum LockTypeEnum { adLockReadOnly = 1 }
+    public enum ObjectStateEnum { adStateOpen = 1 }
 
     public class Connection
     {
@@ -68,6 +69,7 @@ namespace ADODB
 
         public bool EOF => position >= rows.Rows.Count;
         public int RecordCount => rows.Rows.Count;
+        public int State => rows == null ? 0 : (int)ObjectStateEnum.adStateOpen;
         public Fields Fields => new Fields(rows.Rows[position]);
         public void MoveNext() => position++;
         public void Close() => rows = null;
