@@ -47,10 +47,8 @@ namespace Esterometro2022
                 BaseParcellazione.Open("Data Source=" + DBParcellazione);
                 return true;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                ProjectData.ClearProjectError();
                 return false;
             }
         }

@@ -77,11 +77,8 @@ namespace Esterometro2022
                     stbModello.Panels["pgbTempo"].ProgressBarMaxValue = r.RecordCount + 10;
                     stbModello.Panels["pgbTempo"].ProgressBarValue = 0;
                 }
-                catch (Exception ex)
+                catch (Exception)
                 {
-                    Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                    Exception x = ex;
-                    Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
                 }
 
                 while (!r.EOF)
@@ -251,11 +248,8 @@ namespace Esterometro2022
                     {
                         stbModello.Panels["pgbTempo"].ProgressBarValue = stbModello.Panels["pgbTempo"].ProgressBarValue + 1;
                     }
-                    catch (Exception ex)
+                    catch (Exception)
                     {
-                        Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                        Exception x = ex;
-                        Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
                     }
 
                     r.MoveNext();
@@ -284,23 +278,17 @@ namespace Esterometro2022
                     stbModello.Panels["pgbTempo"].ProgressBarMaxValue = NumeroRecord + 10;
                     stbModello.Panels["pgbTempo"].ProgressBarValue = 0;
                 }
-                catch (Exception ex)
+                catch (Exception)
                 {
-                    Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                    Exception x = ex;
-                    Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
                 }
             }
             catch (Exception ex)
             {
-                Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                Exception x = ex;
                 // Any failure while opening or reading the records ends the import here. Rows
                 // added before the failure stay in the grid; a recordset still open is closed.
                 if (r != null && r.State == (int)ObjectStateEnum.adStateOpen)
                     r.Close();
-                basGestioneErrore.GestioneERRORE(0, x.Message, "ImportDaParcellazioneAcquisti");
-                Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+                basGestioneErrore.GestioneERRORE(0, ex.Message, "ImportDaParcellazioneAcquisti");
             }
         }
 
@@ -342,14 +330,11 @@ namespace Esterometro2022
             }
             catch (Exception ex)
             {
-                Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                Exception x = ex;
                 // The cursor and the form are restored before the error is reported, so the screen
                 // does not stay busy or disabled.
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
                 Enabled = true;
-                basGestioneErrore.GestioneERRORE(0, x.Message, Text + " - AccendiLBLAnomalie");
-                Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+                basGestioneErrore.GestioneERRORE(0, ex.Message, Text + " - AccendiLBLAnomalie");
             }
         }
 
@@ -436,12 +421,9 @@ namespace Esterometro2022
             }
             catch (Exception ex)
             {
-                Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                Exception X = ex;
                 // On a query failure the error is reported, and whatever suffix was set so far,
                 // usually "", is returned.
-                basGestioneErrore.GestioneERRORE(0, X.Message, "TrovaSezionaleFatturazione");
-                Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+                basGestioneErrore.GestioneERRORE(0, ex.Message, "TrovaSezionaleFatturazione");
             }
             return rtn;
         }
@@ -483,10 +465,7 @@ namespace Esterometro2022
             }
             catch (Exception ex)
             {
-                Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(ex);
-                Exception X = ex;
-                basGestioneErrore.GestioneERRORE(0, X.Message, "TrovaSezionaleParcellazione");
-                Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
+                basGestioneErrore.GestioneERRORE(0, ex.Message, "TrovaSezionaleParcellazione");
             }
             return rtn;
         }

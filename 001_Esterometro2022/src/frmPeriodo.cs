@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Janus.Windows.EditControls;
 using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
 
 namespace Esterometro2022
 {
@@ -66,11 +65,8 @@ namespace Esterometro2022
 
 				cmbPeriodo.SelectedValue = PeriodoSel;
 			}
-			catch (Exception ex)
+			catch (Exception)
 			{
-				ProjectData.SetProjectError(ex);
-				Exception exc = ex;
-				ProjectData.ClearProjectError();
 			}
 		}
 
