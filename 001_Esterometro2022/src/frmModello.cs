@@ -13,13 +13,13 @@ namespace Esterometro2022
     {
         private void ImportDaParcellazioneAcquisti()
         {
-            bool Trovati = default;
+            bool Trovati = false;
             Recordset r = new Recordset();
             try
             {
                 if (!basModulo.ApriDBParcellazione())
                 {
-                    Interaction.MsgBox("Versione di Mondo Abaco Parcellazione non aggiornata, per procedere con l'import aggiornare prima Mondo Abaco Parcellazione", Microsoft.VisualBasic.MsgBoxStyle.Information, "Controllo:");
+                    Interaction.MsgBox("Versione di Mondo Abaco Parcellazione non aggiornata, per procedere con l'import aggiornare prima Mondo Abaco Parcellazione", MsgBoxStyle.Information, "Controllo:");
                     return;
                 }
 
@@ -223,7 +223,7 @@ namespace Esterometro2022
                                 }
                             }
 
-                            i = (int)Conversion.Int(i + 1);
+                            i++;
                         }
                         while (i <= 4);
                         // The row checks run even when the header already failed, so their
@@ -268,7 +268,7 @@ namespace Esterometro2022
                 }
                 else
                 {
-                    Interaction.MsgBox("Non è stato trovato nessun documento da importare", Microsoft.VisualBasic.MsgBoxStyle.Information, "Controllo:");
+                    Interaction.MsgBox("Non è stato trovato nessun documento da importare", MsgBoxStyle.Information, "Controllo:");
                 }
 
                 try
