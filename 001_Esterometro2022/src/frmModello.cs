@@ -302,26 +302,24 @@ namespace Esterometro2022
                 // The label is hidden first, so it shows only if some current row has ERRORI true.
                 // Empty grids leave it hidden.
                 stbModello.Panels["lblPresenzaDiErrori"].Visible = false;
-                Janus.Windows.GridEX.GridEXRow var;
+                GridEXRow Riga;
                 int Passo = 0;
-                int loopTo = rptcListaVendite.RecordCount - 1;
-                for (Passo = 0; Passo <= loopTo; Passo++)
+                for (Passo = 0; Passo < rptcListaVendite.RecordCount; Passo++)
                 {
-                    var = rptcListaVendite.GetRow(Passo);
+                    Riga = rptcListaVendite.GetRow(Passo);
                     // The search stops at the first row with an error, since one is enough to show
                     // the label.
-                    if (Operators.ConditionalCompareObjectEqual(var.Cells["ERRORI"].Value, true, false))
+                    if (Operators.ConditionalCompareObjectEqual(Riga.Cells["ERRORI"].Value, true, false))
                     {
                         stbModello.Panels["lblPresenzaDiErrori"].Visible = true;
                         break;
                     }
                 }
 
-                int loopTo1 = rptcListaAcquisti.RecordCount - 1;
-                for (Passo = 0; Passo <= loopTo1; Passo++)
+                for (Passo = 0; Passo < rptcListaAcquisti.RecordCount; Passo++)
                 {
-                    var = rptcListaAcquisti.GetRow(Passo);
-                    if (Operators.ConditionalCompareObjectEqual(var.Cells["ERRORI"].Value, true, false))
+                    Riga = rptcListaAcquisti.GetRow(Passo);
+                    if (Operators.ConditionalCompareObjectEqual(Riga.Cells["ERRORI"].Value, true, false))
                     {
                         stbModello.Panels["lblPresenzaDiErrori"].Visible = true;
                         break;
