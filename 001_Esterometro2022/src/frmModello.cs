@@ -401,18 +401,15 @@ namespace Esterometro2022
                 ss.Open("SELECT * FROM SEZIONALI WHERE CodiceAz=" + basModulo.CodiceAz + " AND CodiceSezionale=" + Sez + "", basModulo.BaseFatturazione, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly);
                 if (!ss.EOF)
                 {
+                    // A null or empty SIGLA gives no suffix at all, rather than a bare "/".
+                    if (!Information.IsDBNull(ss.Fields["SIGLA"].Value))
                     {
-                        var withBlock = ss;
-                        // A null or empty SIGLA gives no suffix at all, rather than a bare "/".
-                        if (!Information.IsDBNull(withBlock.Fields["SIGLA"].Value))
-                        {
-                            if (Strings.Len(withBlock.Fields["SIGLA"].Value) > 0)
-                                rtn = Conversions.ToString(Operators.ConcatenateObject("/", withBlock.Fields["SIGLA"].Value));
-                        }
-
-                        if (Operators.ConditionalCompareObjectEqual(withBlock.Fields["TIPO"].Value, "Fatture elettroniche", false))
-                            SezionaleFE = true;
+                        if (Strings.Len(ss.Fields["SIGLA"].Value) > 0)
+                            rtn = Conversions.ToString(Operators.ConcatenateObject("/", ss.Fields["SIGLA"].Value));
                     }
+
+                    if (Operators.ConditionalCompareObjectEqual(ss.Fields["TIPO"].Value, "Fatture elettroniche", false))
+                        SezionaleFE = true;
                 }
                 ss.Close();
                 ss = null;
@@ -444,19 +441,16 @@ namespace Esterometro2022
                 ss.Open("SELECT * FROM SEZIONALI WHERE CodiceAz=" + basModulo.CodiceAz + " AND CodiceSezionale=" + Sez + "", basModulo.BaseParcellazione, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockReadOnly);
                 if (!ss.EOF)
                 {
+                    if (!Information.IsDBNull(ss.Fields["SIGLA"].Value))
                     {
-                        var withBlock = ss;
-                        if (!Information.IsDBNull(withBlock.Fields["SIGLA"].Value))
-                        {
-                            if (Strings.Len(withBlock.Fields["SIGLA"].Value) > 0)
-                                rtn = Conversions.ToString(Operators.ConcatenateObject("/", withBlock.Fields["SIGLA"].Value));
-                        }
-
-                        // SezionaleFE is set as a side effect and is overwritten by the next
-                        // lookup.
-                        if (Operators.ConditionalCompareObjectEqual(withBlock.Fields["TIPO"].Value, "Fatture elettroniche", false))
-                            SezionaleFE = true;
+                        if (Strings.Len(ss.Fields["SIGLA"].Value) > 0)
+                            rtn = Conversions.ToString(Operators.ConcatenateObject("/", ss.Fields["SIGLA"].Value));
                     }
+
+                    // SezionaleFE is set as a side effect and is overwritten by the next
+                    // lookup.
+                    if (Operators.ConditionalCompareObjectEqual(ss.Fields["TIPO"].Value, "Fatture elettroniche", false))
+                        SezionaleFE = true;
                 }
                 ss.Close();
                 ss = null;
