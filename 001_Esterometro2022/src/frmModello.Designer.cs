@@ -9,7 +9,6 @@ using Janus.Windows.UI.StatusBar;
 
 namespace Esterometro2022
 {
-    [global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
     public partial class frmModello : System.Windows.Forms.Form
     {
         private System.ComponentModel.IContainer components;

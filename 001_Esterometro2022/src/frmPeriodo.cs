@@ -7,7 +7,6 @@ using Microsoft.VisualBasic;
 
 namespace Esterometro2022
 {
-	[global::Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
 	public class frmPeriodo : System.Windows.Forms.Form
 	{
 		private System.ComponentModel.IContainer components;
