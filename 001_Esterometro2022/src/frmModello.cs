@@ -529,19 +529,19 @@ namespace Esterometro2022
 
         public void AttivaFiltroVendite()
         {
-            Filtra(rptcListaVendite, txtFiltroVendite.Text);
+            Filtra(Elenco(false), txtFiltroVendite.Text);
         }
 
         public void AttivaFiltroAcquisti()
         {
-            Filtra(rptcListaAcquisti, txtFiltroAcquisti.Text);
+            Filtra(Elenco(true), txtFiltroAcquisti.Text);
         }
 
         // Shows only the rows whose counterparty name holds the text, in any case; no text shows all.
-        private static void Filtra(GridEX Lista, string Testo)
+        private static void Filtra(DataTable Lista, string Testo)
         {
             string Cerca = Regex.Replace(Testo, @"[\[\]*%]", "[$0]").Replace("'", "''");
-            ((DataTable)Lista.DataSource).DefaultView.RowFilter = Testo.Length == 0 ? "" : "DENOMINAZIONE LIKE '%" + Cerca + "%'";
+            Lista.DefaultView.RowFilter = Testo.Length == 0 ? "" : "DENOMINAZIONE LIKE '%" + Cerca + "%'";
         }
     }
 }
